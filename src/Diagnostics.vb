@@ -12,12 +12,12 @@ Public Class Diagnostics
         End Get
     End Property
 
-    Public Sub AddTraceInfo(className As String, methodName As String, info As String)
+    Public Sub AddTraceInfo(ByVal className As String, ByVal methodName As String, ByVal info As String)
         _trace.AppendLine(className & "." & methodName & " " & info)
     End Sub
 
     ' Mails the error to appSettings ErrorEmailTo through Web.config's mail settings.
-    Public Sub SendErrorEmail(exception As Exception)
+    Public Sub SendErrorEmail(ByVal exception As Exception)
         Using message As New MailMessage(), client As New SmtpClient()
             message.To.Add(ConfigurationManager.AppSettings("ErrorEmailTo"))
             message.Subject = "Error on " & PageName

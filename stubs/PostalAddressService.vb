@@ -8,7 +8,7 @@ Public Class PostalAddressService
         {"COURT", "CT"}, {"PLACE", "PL"}, {"CIRCLE", "CIR"}, {"HIGHWAY", "HWY"}, {"PARKWAY", "PKWY"}, {"TERRACE", "TER"},
         {"NORTH", "N"}, {"SOUTH", "S"}, {"EAST", "E"}, {"WEST", "W"}, {"APARTMENT", "APT"}, {"SUITE", "STE"}}
 
-    Public Function Verify(address As UserInformation) As UserInformation
+    Public Function Verify(ByVal address As UserInformation) As UserInformation
         Dim street = Standard(address.Address)
         Dim zip = Regex.Match(If(address.Zip, ""), "^\d{5}(?=$|-?\d{4}$)").Value
         If Not Regex.IsMatch(street, "^\d") OrElse zip = "" Then Return Nothing
@@ -16,7 +16,7 @@ Public Class PostalAddressService
             .City = If(address.City, "").Trim().ToUpper(), .State = If(address.State, "").ToUpper(), .Zip = zip}
     End Function
 
-    Private Shared Function Standard(text As String) As String
+    Private Shared Function Standard(ByVal text As String) As String
         Dim words = If(text, "").ToUpper().Replace(".", "").Replace(",", " ").Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
         Return String.Join(" ", words.Select(Function(word) If(Abbreviations.ContainsKey(word), Abbreviations(word), word)))
     End Function

@@ -22,8 +22,8 @@ Public Class MailInLookupTests
     End Function
 
     ' Fills in the whole form as a new visitor and presses Continue.
-    Private Function PressContinue(lastName As String, email As String, Optional password As String = "secret1", Optional firstName As String = "John",
-                              Optional zip As String = "12345", Optional phone As String = "555-123-4567", Optional address As String = "12 Oak St") As HttpResponseMessage
+    Private Function PressContinue(ByVal lastName As String, ByVal email As String, Optional ByVal password As String = "secret1", Optional ByVal firstName As String = "John",
+                              Optional ByVal zip As String = "12345", Optional ByVal phone As String = "555-123-4567", Optional ByVal address As String = "12 Oak St") As HttpResponseMessage
         Post()
         Dim parts = phone.Split("-"c)
         Return Post("txtfirstName", firstName, "txtLastName", lastName, "txtEmail", email, "txtConfirmEmail", email, "txtPassword", password,
@@ -31,7 +31,7 @@ Public Class MailInLookupTests
                     "txtZip", zip, "area", parts(0), "prefix", parts(1), "extension", parts(2), "btnContinue", "Continue")
     End Function
 
-    Private Shared Function Sql(query As String, ParamArray values() As Object) As Object
+    Private Shared Function Sql(ByVal query As String, ParamArray values() As Object) As Object
         Using connection As New NpgsqlConnection("Host=127.0.0.1;Database=mailin;Username=mailin;Password=mailin"), command As New NpgsqlCommand(query, connection)
             connection.Open()
             For i = 0 To values.Length - 1
@@ -48,19 +48,19 @@ Public Class MailInLookupTests
         Return name
     End Function
 
-    Private Shared Function NewAccount(email As String) As Integer
+    Private Shared Function NewAccount(ByVal email As String) As Integer
         Return Sql("INSERT INTO accounts (first_name, last_name, email, password_hash, state, phone) VALUES ('Ann', 'Old', @p0, crypt('secret1', gen_salt('bf')), 'IL', '555-000-1111') RETURNING user_id", email)
     End Function
 
-    Private Shared Function LinkedUser(id As Integer) As Object
+    Private Shared Function LinkedUser(ByVal id As Integer) As Object
         Return Sql("SELECT user_id FROM mailin_submissions WHERE id = @p0", id)
     End Function
 
-    Private Shared Function AccountsWith(email As String) As Long
+    Private Shared Function AccountsWith(ByVal email As String) As Long
         Return Sql("SELECT count(*) FROM accounts WHERE email = @p0", email)
     End Function
 
-    Private Shared Sub AssertSentToDashboard(response As HttpResponseMessage)
+    Private Shared Sub AssertSentToDashboard(ByVal response As HttpResponseMessage)
         Assert.Equal(HttpStatusCode.Found, response.StatusCode)
         Assert.Equal("/Obsalia/User/Dashboard.aspx", response.Headers.Location.OriginalString)
         Assert.Contains(response.Headers.GetValues("Set-Cookie"), Function(cookie) cookie.Contains("AUTH="))
@@ -99,7 +99,7 @@ Public Class MailInLookupTests
     <Theory>
     <InlineData("54321", "555-123-4567")>
     <InlineData("12345", "555-123-0000")>
-    Public Sub NoMatchingRecordIsReported(zip As String, phone As String)
+    Public Sub NoMatchingRecordIsReported(ByVal zip As String, ByVal phone As String)
         Dim id As Integer
         Dim name = NewSubmission(id)
         PressContinue(name, name & "@example.com", zip:=zip, phone:=phone)
@@ -111,7 +111,7 @@ Public Class MailInLookupTests
     <InlineData("J0hn", "", "validating your First Name")>
     <InlineData("John", "1", "validating your Last Name")>
     <InlineData("", "", "There was an error validating your data")>
-    Public Sub NamesAreChecked(firstName As String, lastNameSuffix As String, message As String)
+    Public Sub NamesAreChecked(ByVal firstName As String, ByVal lastNameSuffix As String, ByVal message As String)
         Dim id As Integer
         Dim name = NewSubmission(id) & lastNameSuffix
         PressContinue(name, name & "@example.com", firstName:=firstName)

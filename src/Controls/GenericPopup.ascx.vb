@@ -20,7 +20,7 @@ Public Class GenericPopup
     Protected WithEvents btnPopup As System.Web.UI.HtmlControls.HtmlInputButton
 
     ' The page passes the last two strings empty.
-    Public Sub ShowPopup(button As PopUpButton, icon As PopUpIcon, width As PopUpWidth, title As String, message As String, extra1 As String, extra2 As String)
+    Public Sub ShowPopup(ByVal button As PopUpButton, ByVal icon As PopUpIcon, ByVal width As PopUpWidth, ByVal title As String, ByVal message As String, ByVal extra1 As String, ByVal extra2 As String)
         pnlPopup.Width = Unit.Pixel(width)
         pnlPopup.CssClass = "popup-" & icon.ToString().ToLower()
         litTitle.Text = title

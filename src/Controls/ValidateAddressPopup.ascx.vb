@@ -9,7 +9,7 @@ End Class
 Public Class Controls_ValidateAddressPopup
     Inherits System.Web.UI.UserControl
 
-    Public Event SelectionMade(sender As Object, e As AddressArgs)
+    Public Event SelectionMade(ByVal sender As Object, ByVal e As AddressArgs)
 
     Protected WithEvents pnlAddress As Panel
     Protected WithEvents litEntered As Literal
@@ -18,7 +18,7 @@ Public Class Controls_ValidateAddressPopup
     Protected WithEvents btnVerified As Button
     Protected WithEvents btnClose As Button
 
-    Public Sub ShowPopup(entered As UserInformation, verified As UserInformation)
+    Public Sub ShowPopup(ByVal entered As UserInformation, ByVal verified As UserInformation)
         ViewState("entered") = entered
         ViewState("verified") = verified
         litEntered.Text = Describe(entered)
@@ -26,11 +26,11 @@ Public Class Controls_ValidateAddressPopup
         pnlAddress.Visible = True
     End Sub
 
-    Private Shared Function Describe(address As UserInformation) As String
+    Private Shared Function Describe(ByVal address As UserInformation) As String
         Return String.Join(", ", {address.Address, address.ApartmentSuite, address.City, address.State & " " & address.Zip}.Where(Function(part) part <> ""))
     End Function
 
-    Protected Sub Choose(sender As Object, e As EventArgs) Handles btnEntered.Click, btnVerified.Click, btnClose.Click
+    Protected Sub Choose(ByVal sender As Object, ByVal e As EventArgs) Handles btnEntered.Click, btnVerified.Click, btnClose.Click
         pnlAddress.Visible = False
         Dim chosen As UserInformation = Nothing
         If sender Is btnEntered Then chosen = ViewState("entered")

@@ -7,10 +7,10 @@ Namespace MinoLix.Web.Presenters
             Return connection
         End Function
 
-        Function Run(sql As String, ParamArray values() As Object) As Object
+        Function Run(ByVal sql As String, ParamArray values() As Object) As Object
             Using connection = Open(), command As New NpgsqlCommand(sql, connection)
                 For i = 0 To values.Length - 1
-                    command.Parameters.AddWithValue("p" & i, If(values(i), DBNull.Value))
+                    command.Parameters.AddWithValue("p" & i, values(i))
                 Next
                 Return command.ExecuteScalar()
             End Using
@@ -20,12 +20,12 @@ Namespace MinoLix.Web.Presenters
     Public Class MailInPresenter
         Private ReadOnly _view As IMailInView
 
-        Public Sub New(view As IMailInView)
+        Public Sub New(ByVal view As IMailInView)
             _view = view
         End Sub
 
         ' Vaid: 1 valid, -1 first name, -2 last name, 0 a name is empty.
-        Public Sub ValidatePageData(items As Step1ValidationItems)
+        Public Sub ValidatePageData(ByVal items As Step1ValidationItems)
             Dim name As New Regex("^[A-Za-z .'-]+$")
             If items.FirstName = "" OrElse items.Lastname = "" Then
                 items.Vaid = 0
@@ -39,11 +39,11 @@ Namespace MinoLix.Web.Presenters
             _view.ValidateData = items
         End Sub
 
-        Public Sub SearchForMailInUser(zip As String, phone As String, lastName As String)
+        Public Sub SearchForMailInUser(ByVal zip As String, ByVal phone As String, ByVal lastName As String)
             _view.UserUID = If(Run("SELECT id FROM mailin_submissions WHERE zip = @p0 AND phone = @p1 AND lower(last_name) = lower(@p2) ORDER BY id LIMIT 1", zip, phone, lastName), 0)
         End Sub
 
-        Public Sub LinkUserToSubmission(userID As Integer, id As Integer)
+        Public Sub LinkUserToSubmission(ByVal userID As Integer, ByVal id As Integer)
             Run("UPDATE mailin_submissions SET user_id = @p0 WHERE id = @p1", userID, id)
         End Sub
     End Class
@@ -51,11 +51,11 @@ Namespace MinoLix.Web.Presenters
     Public Class MembershipPresenter
         Private ReadOnly _view As IMembershipView
 
-        Public Sub New(view As IMembershipView)
+        Public Sub New(ByVal view As IMembershipView)
             _view = view
         End Sub
 
-        Public Sub GetExistingUserInformation(login As UserLogin)
+        Public Sub GetExistingUserInformation(ByVal login As UserLogin)
             Dim user As UserInformation = Nothing
             Using connection = Open(), command As New NpgsqlCommand("SELECT user_id, first_name, last_name, email, address, apartment_suite, city, state, zip, phone FROM accounts WHERE lower(email) = lower(@p0) AND password_hash = crypt(@p1, password_hash)", connection)
                 command.Parameters.AddWithValue("p0", login.LoginName)
@@ -71,13 +71,13 @@ Namespace MinoLix.Web.Presenters
             _view.IsExistingUser = user IsNot Nothing
         End Sub
 
-        Public Sub ExecuteUserLogin(login As UserLogin)
+        Public Sub ExecuteUserLogin(ByVal login As UserLogin)
             FormsAuthentication.SetAuthCookie(login.LoginName, False)
             _view.LoginResult = login
         End Sub
 
         ' Stores a new account, its password hashed with pgcrypto, and signs the user in.
-        Public Sub SaveUserInformation(user As UserInformation)
+        Public Sub SaveUserInformation(ByVal user As UserInformation)
             user.UserID = Run("INSERT INTO accounts (first_name, last_name, email, password_hash, security_question, security_answer, address, apartment_suite, city, state, zip, phone) " &
                 "VALUES (@p0, @p1, @p2, crypt(@p3, gen_salt('bf')), @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11) RETURNING user_id",
                 user.FirstName, user.LastName, user.EmailAddress, user.Password, user.SecurityQuestion, user.SecurityQuestionAnswer,
@@ -90,12 +90,12 @@ Namespace MinoLix.Web.Presenters
     Public Class AddressValidatePresenter
         Private ReadOnly _view As IAddressValidateView
 
-        Public Sub New(view As IAddressValidateView)
+        Public Sub New(ByVal view As IAddressValidateView)
             _view = view
         End Sub
 
         ' Hands back the addresses that the postal service verifies.
-        Public Sub AddressValidate(addresses As List(Of UserInformation))
+        Public Sub AddressValidate(ByVal addresses As List(Of UserInformation))
             Dim service As New PostalAddressService
             Dim verified As New List(Of UserInformation)
             For Each address In addresses
