@@ -60,10 +60,11 @@ Public Class MailInLookupTests
         Return Sql("SELECT count(*) FROM accounts WHERE email = @p0", email)
     End Function
 
-    Private Shared Sub AssertSentToDashboard(ByVal response As HttpResponseMessage)
+    Private Sub AssertSentToDashboard(ByVal response As HttpResponseMessage)
         Assert.Equal(HttpStatusCode.Found, response.StatusCode)
         Assert.Equal("/Obsalia/User/Dashboard.aspx", response.Headers.Location.OriginalString)
         Assert.Contains(response.Headers.GetValues("Set-Cookie"), Function(cookie) cookie.Contains("AUTH="))
+        Assert.Equal(HttpStatusCode.OK, _client.GetAsync(New Uri(New Uri(Site), response.Headers.Location)).Result.StatusCode)
     End Sub
 
     <Fact>
