@@ -3,7 +3,7 @@
 <%@ Register TagPrefix="uc" TagName="ValidateAddressPopup" Src="~/Controls/ValidateAddressPopup.ascx" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><title></title></head>
+<head runat="server"><meta charset="utf-8" /><title></title></head>
 <body>
 <form id="form1" runat="server">
 <asp:Panel ID="Panel1" runat="server" DefaultButton="btnContinue">
