@@ -1,17 +1,18 @@
 Namespace MinoLix.Web.Presenters
-    ' Opens the site's database, named MailIn in Web.config.
+    ' Commands on the site's database, named MailIn in Web.config, with values as parameters @p0, @p1, ...
     Friend Module Database
-        Function Open() As NpgsqlConnection
+        Function NewCommand(ByVal sql As String, ParamArray values() As Object) As NpgsqlCommand
             Dim connection As New NpgsqlConnection(ConfigurationManager.ConnectionStrings("MailIn").ConnectionString)
             connection.Open()
-            Return connection
+            Dim command As New NpgsqlCommand(sql, connection)
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("p" & i, values(i))
+            Next
+            Return command
         End Function
 
         Function Run(ByVal sql As String, ParamArray values() As Object) As Object
-            Using connection = Open(), command As New NpgsqlCommand(sql, connection)
-                For i = 0 To values.Length - 1
-                    command.Parameters.AddWithValue("p" & i, values(i))
-                Next
+            Using command = NewCommand(sql, values), connection = command.Connection
                 Return command.ExecuteScalar()
             End Using
         End Function
@@ -57,15 +58,12 @@ Namespace MinoLix.Web.Presenters
 
         Public Sub GetExistingUserInformation(ByVal login As UserLogin)
             Dim user As UserInformation = Nothing
-            Using connection = Open(), command As New NpgsqlCommand("SELECT user_id, first_name, last_name, email, address, apartment_suite, city, state, zip, phone FROM accounts WHERE lower(email) = lower(@p0) AND password_hash = crypt(@p1, password_hash)", connection)
-                command.Parameters.AddWithValue("p0", login.LoginName)
-                command.Parameters.AddWithValue("p1", login.Password)
-                Using reader = command.ExecuteReader()
-                    If reader.Read() Then
-                        user = New UserInformation With {.UserID = reader(0), .FirstName = reader(1), .LastName = reader(2), .EmailAddress = reader(3),
-                            .Address = reader(4), .ApartmentSuite = reader(5), .City = reader(6), .State = reader(7), .Zip = reader(8), .Phone = reader(9)}
-                    End If
-                End Using
+            Using command = NewCommand("SELECT user_id, first_name, last_name, email, address, apartment_suite, city, state, zip, phone FROM accounts WHERE lower(email) = lower(@p0) AND password_hash = crypt(@p1, password_hash)", login.LoginName, login.Password),
+                  connection = command.Connection, reader = command.ExecuteReader()
+                If reader.Read() Then
+                    user = New UserInformation With {.UserID = reader(0), .FirstName = reader(1), .LastName = reader(2), .EmailAddress = reader(3),
+                        .Address = reader(4), .ApartmentSuite = reader(5), .City = reader(6), .State = reader(7), .Zip = reader(8), .Phone = reader(9)}
+                End If
             End Using
             _view.LoginUserInformation = user
             _view.IsExistingUser = user IsNot Nothing
