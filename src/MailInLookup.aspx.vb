@@ -243,7 +243,7 @@ Public Class Obsalia_MailInLookup
     End Sub
 
     Protected Sub btnContinue_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnContinue.Click
-        If ValidatePageData() = True AndAlso ValidateAddressDataEntry() = True Then
+        If ValidatePageData() = True AndAlso Page.IsValid = True AndAlso ValidateAddressDataEntry() = True Then
             SaveUserData()
             HttpContext.Current.Response.Redirect("~/Obsalia/User/Dashboard.aspx", False)
             HttpContext.Current.ApplicationInstance.CompleteRequest()

@@ -80,6 +80,8 @@ Public Class MailInLookupTests
         Dim id As Integer
         Dim name = NewSubmission(id)
         Dim email = name & "@example.com"
+        Assert.Equal(HttpStatusCode.OK, PressContinue(name, email, password:="").StatusCode)
+        Assert.Equal(0L, AccountsWith(email))
         AssertSentToDashboard(PressContinue(name.ToUpper(), email))
         Dim userID = Sql("SELECT user_id FROM accounts WHERE email = @p0 AND password_hash = crypt('secret1', password_hash)", email)
         Assert.NotNull(userID)
