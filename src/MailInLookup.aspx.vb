@@ -310,13 +310,13 @@ Public Class Obsalia_MailInLookup
     Protected Function ValidatePageData() As Boolean
         Dim errorCount As Integer = 0
 
-        Dim validateItems As Step1ValidationItems              ' first name, last name, and mail-in code
+        Dim validateItems As Step1ValidationItems              ' first name, last name, and the result of their validation
         Dim errorList As New StringBuilder
 
         validateItems = New Step1ValidationItems
         validateItems.FirstName = txtfirstName.Text.Trim
-        validateItems.Lastname = txtLastName.Text.Trim
-        validateItems.Vaid = 0
+        validateItems.LastName = txtLastName.Text.Trim
+        validateItems.ValidationResult = 0
 
         mailinPresenter.ValidatePageData(validateItems)
 
@@ -360,7 +360,7 @@ Public Class Obsalia_MailInLookup
     End Function
 
     Protected Sub LoadValidatedData(ByVal dataReturn As Step1ValidationItems)
-        MailInValidationResult = dataReturn.Vaid
+        MailInValidationResult = dataReturn.ValidationResult
     End Sub
 
     Protected Sub SaveUserData()

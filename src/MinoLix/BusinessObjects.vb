@@ -30,7 +30,7 @@ Namespace MinoLix.Web.BusinessObjects
     ' First name, last name and the result of their validation.
     Public Class Step1ValidationItems
         Public Property FirstName As String
-        Public Property Lastname As String
-        Public Property Vaid As Integer
+        Public Property LastName As String
+        Public Property ValidationResult As Integer
     End Class
 End Namespace

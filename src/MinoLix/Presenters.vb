@@ -25,17 +25,17 @@ Namespace MinoLix.Web.Presenters
             _view = view
         End Sub
 
-        ' Vaid: 1 valid, -1 first name, -2 last name, 0 a name is empty.
+        ' ValidationResult: 1 valid, -1 first name, -2 last name, 0 a name is empty.
         Public Sub ValidatePageData(ByVal items As Step1ValidationItems)
             Dim name As New Regex("^[A-Za-z .'-]+$")
-            If items.FirstName = "" OrElse items.Lastname = "" Then
-                items.Vaid = 0
+            If items.FirstName = "" OrElse items.LastName = "" Then
+                items.ValidationResult = 0
             ElseIf Not name.IsMatch(items.FirstName) Then
-                items.Vaid = -1
-            ElseIf Not name.IsMatch(items.Lastname) Then
-                items.Vaid = -2
+                items.ValidationResult = -1
+            ElseIf Not name.IsMatch(items.LastName) Then
+                items.ValidationResult = -2
             Else
-                items.Vaid = 1
+                items.ValidationResult = 1
             End If
             _view.ValidateData = items
         End Sub
