@@ -101,7 +101,7 @@ Public Class Obsalia_MailInLookup
 
     Protected ReadOnly Property ApplicationInstance() As Global.System.Web.HttpApplication
         Get
-            Return CType(Me.Context.ApplicationInstance, Global.System.Web.HttpApplication)
+            Return Me.Context.ApplicationInstance
         End Get
     End Property
 
@@ -250,7 +250,7 @@ Public Class Obsalia_MailInLookup
         End If
     End Sub
 
-    Protected Overloads Sub SelectionMade(ByVal sender As Object, ByVal e As AddressArgs) Handles mpeAddrValidate.SelectionMade
+    Protected Sub SelectionMade(ByVal sender As Object, ByVal e As AddressArgs) Handles mpeAddrValidate.SelectionMade
         If e.ChosenAddress IsNot Nothing Then
             txtAddress.Text = e.ChosenAddress.Address
             txtAddress2.Text = e.ChosenAddress.ApartmentSuite
@@ -262,8 +262,7 @@ Public Class Obsalia_MailInLookup
     End Sub
 
     Protected Function ValidateAddressDataEntry() As Boolean
-        Dim retVal As New Boolean
-        retVal = True
+        Dim retVal As Boolean = True
         Dim addresses As New List(Of UserInformation)
         Dim userInt As UserInformation
 
@@ -325,7 +324,6 @@ Public Class Obsalia_MailInLookup
             Case 0
                 errorCount += 1
                 errorList.Append("There was an error validating your data.  Please recheck your information and try again.")
-                Exit Select
             Case 1
                 ' success - nothing to report
                 mailinPresenter.SearchForMailInUser(txtZip.Text.Trim, area.Text.Trim + "-" + prefix.Text.Trim + "-" + [extension].Text.Trim, txtLastName.Text.Trim)
@@ -336,19 +334,15 @@ Public Class Obsalia_MailInLookup
                     errorList.Append("Sorry! We’re unable to locate your information in our system. Please try again or, if you’d like to speak with the support team, call 1-800-555-0199.")
                     errorCount += 1
                 End If
-                Exit Select
-            Case Is = -1
+            Case -1
                 errorCount += 1
                 errorList.Append("There was an error validating your First Name.  Special Characters are not allowed in this field.  Please update your information and try again.")
-                Exit Select
-            Case Is = -2
+            Case -2
                 errorCount += 1
                 errorList.Append("There was an error validating your Last Name.  Special Characters are not allowed in this field.  Please update your information and try again.")
-                Exit Select
             Case Else
                 errorCount += 1
                 errorList.Append("There was an error validating your data.  Please recheck your information and try again.")
-                Exit Select
         End Select
 
 
